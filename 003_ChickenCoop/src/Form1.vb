@@ -99,7 +99,7 @@ Public Class Form1
         ' Restart button
         restartButton = New Button()
         restartButton.Text = "Restart Game"
-        restartButton.Font = New System.Drawing.Font("Arial", 0.5, FontStyle.Bold)
+        restartButton.Font = New System.Drawing.Font("Arial", 10, FontStyle.Bold)
         restartButton.Size = New Size(120, 40)
         restartButton.Location = New Point(650, 20)
         restartButton.BackColor = System.Drawing.Color.LightYellow
@@ -192,6 +192,18 @@ Public Class Form1
         For Each egg As PictureBox In eggs
             e.Graphics.DrawImage(eggImage, egg.Left, egg.Top, egg.Width, egg.Height)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' A click inside the 50x50 sleeping figure wakes Mrs. Jansen and ends the round as the
+    ''' countdown does. Chickens and eggs are controls of their own, so their clicks never get here.
+    ''' </summary>
+    Private Sub GamePanel_MouseClick(sender As Object, e As MouseEventArgs)
+        If New Rectangle(mrsJansenX, mrsJansenY, 50, 50).Contains(e.Location) Then
+            timer.Stop()
+            timer.Enabled = False
+            MessageBox.Show("Game Over! Final Score: " & score.ToString(), "Mrs. Jansen Woke Up!", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
     End Sub
 
     Private Sub CreateEgg(x As Integer, y As Integer)

@@ -528,7 +528,7 @@ Public Class Form1
     End Sub
 
     <STAThread>
-    Public Sub Main()
+    Public Shared Sub Main()
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
         Application.Run(New Form1())
