@@ -68,18 +68,25 @@ Public Class Form1
         Me.BackColor = Color.FromArgb(240, 240, 245)
         Me.DoubleBuffered = True ' Reduce flickering
 
-        ' Initialize sound players
+        ' Initialize sound players from the silent placeholder waves beside the program. Load reads
+        ' each file now, so a missing one leaves its player Nothing instead of failing on a drop.
         Try
+            dropSound = New SoundPlayer(IO.Path.Combine(Application.StartupPath, "drop.wav"))
+            dropSound.Load()
         Catch
             dropSound = Nothing
         End Try
 
         Try
+            winSound = New SoundPlayer(IO.Path.Combine(Application.StartupPath, "win.wav"))
+            winSound.Load()
         Catch
             winSound = Nothing
         End Try
 
         Try
+            drawSound = New SoundPlayer(IO.Path.Combine(Application.StartupPath, "draw.wav"))
+            drawSound.Load()
         Catch
             drawSound = Nothing
         End Try
