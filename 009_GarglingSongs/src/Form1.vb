@@ -293,7 +293,9 @@ Public Class Form1
         currentSongIndex = 0
         timeLeft = 60
 
-        pnlGame.Controls.Clear()
+        ' InitializeGame docks a new panel to fill the form, so the old one must leave the form
+        ' or it covers the new game.
+        Me.Controls.Remove(pnlGame)
         InitializeGame()
     End Sub
 
