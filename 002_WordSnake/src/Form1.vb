@@ -113,6 +113,8 @@ Public Class Form1
             snakePositions.Add(New Point(startX - (i * 20), startY))
         Next
 
+        ' A new snake heads right, away from its body, whatever way the last one went.
+        snakeDirection = Direction.Right
         currentWord = ""
         targetLetter = "A"c
         score = 0
@@ -408,9 +410,9 @@ Public Class Form1
                     If snakeDirection <> Direction.Left Then snakeDirection = Direction.Right
                     Return True
                 Case Keys.Space
-                    ' Toggle pause
-                    gameActive = Not gameActive
-                    If gameActive Then gameTimer.Start() Else gameTimer.Stop()
+                    ' Toggle pause: only the timer stops, so the game stays active and the next
+                    ' Space still reaches this handler to resume it.
+                    gameTimer.Enabled = Not gameTimer.Enabled
                     Return True
             End Select
         End If
