@@ -77,7 +77,11 @@ Public MustInherit Class FormTest
 
     Public Sub Dispose() Implements IDisposable.Dispose
         closer.Dispose()
+        ' Timers that are fields of a form, not components, outlive it unless they are stopped.
         For Each form In forms
+            For Each field In form.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(f) f.FieldType Is GetType(Timer))
+                CType(field.GetValue(form), Timer)?.Dispose()
+            Next
             form.Dispose()
         Next
     End Sub
