@@ -71,21 +71,21 @@ Public Class Form1
         ' Initialize sound players from the silent placeholder waves beside the program. Load reads
         ' each file now, so a missing one leaves its player Nothing instead of failing on a drop.
         Try
-            dropSound = New SoundPlayer(IO.Path.Combine(Application.StartupPath, "drop.wav"))
+            dropSound = New SoundPlayer(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "drop.wav"))
             dropSound.Load()
         Catch
             dropSound = Nothing
         End Try
 
         Try
-            winSound = New SoundPlayer(IO.Path.Combine(Application.StartupPath, "win.wav"))
+            winSound = New SoundPlayer(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "win.wav"))
             winSound.Load()
         Catch
             winSound = Nothing
         End Try
 
         Try
-            drawSound = New SoundPlayer(IO.Path.Combine(Application.StartupPath, "draw.wav"))
+            drawSound = New SoundPlayer(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "draw.wav"))
             drawSound.Load()
         Catch
             drawSound = Nothing
