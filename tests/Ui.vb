@@ -79,8 +79,8 @@ Public MustInherit Class FormTest
         closer.Dispose()
         ' Timers that are fields of a form, not components, outlive it unless they are stopped.
         For Each form In forms
-            For Each field In form.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(f) f.FieldType Is GetType(Timer))
-                CType(field.GetValue(form), Timer)?.Dispose()
+            For Each field In form.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(f) f.FieldType Is GetType(Windows.Forms.Timer))
+                CType(field.GetValue(form), Windows.Forms.Timer)?.Dispose()
             Next
             form.Dispose()
         Next

@@ -355,6 +355,28 @@ Public Class Form1
         End Select
     End Sub
 
+    ''' <summary>
+    ''' The focused Pause button would take the arrow keys to move focus, so they never reached
+    ''' OnKeyDown. They are handed to it here and go no further.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+        Select Case keyData
+            Case Keys.Up, Keys.Down, Keys.Left, Keys.Right
+                OnKeyDown(New KeyEventArgs(keyData))
+                Return True
+        End Select
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
+    ''' <summary>
+    ''' Space already toggled the pause on key down. Marking its release handled keeps the focused
+    ''' Pause button from clicking and toggling it straight back.
+    ''' </summary>
+    Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
+        MyBase.OnKeyUp(e)
+        If e.KeyCode = Keys.Space Then e.Handled = True
+    End Sub
+
     Private Sub TogglePause()
         isPaused = Not isPaused
         If isPaused Then
