@@ -189,7 +189,7 @@ Public Class Form1
         Dim delayTimer = New Timer()
         delayTimer.Interval = 2000
         ' This is a one-shot timer. It stops and disposes itself on its first tick, then moves on
-        ' and resumes the countdown.
+        ' and resumes the countdown, unless the last song has passed and the game is over.
         AddHandler delayTimer.Tick, Sub()
                                         Dim delayTimerLocal As Timer = CType(delayTimer, Timer)
                                         delayTimerLocal.Stop()
@@ -198,7 +198,7 @@ Public Class Form1
                                         ' shown belongs to the song that was just judged.
                                         currentSongIndex += 1
                                         LoadNextSong()
-                                        timer.Start()
+                                        If currentSongIndex < songs.Count Then timer.Start()
                                     End Sub
         delayTimer.Start()
     End Sub
@@ -224,7 +224,7 @@ Public Class Form1
                                        ' or skipped.
                                        currentSongIndex += 1
                                        LoadNextSong()
-                                       timer.Start()
+                                       If currentSongIndex < songs.Count Then timer.Start()
                                    End Sub
         skipTimer.Start()
     End Sub
