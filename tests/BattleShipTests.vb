@@ -84,10 +84,7 @@ Public Class BattleShipTests
     Public Sub AfterAMissTheEnemyFiresOneShot()
         PlaceFleet()
         EnemyCells(False)(0).PerformClick()
-        Dim until = DateTime.Now.AddSeconds(5)
-        While Status() = "Miss! Enemy's turn..." AndAlso DateTime.Now < until
-            Pump(20)
-        End While
+        PumpUntil(Function() Status() <> "Miss! Enemy's turn...")
         Dim shot = Grid("player").Controls.OfType(Of Button)().Single(Function(b) b.Text <> "")
         If shot.Text = "X" Then
             Assert.Equal(("Enemy hit your ship!", Color.Orange), (Status(), shot.BackColor))

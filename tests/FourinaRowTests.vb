@@ -30,8 +30,7 @@ Public Class FourinaRowTests
         columnButtons(3).PerformClick()
         Assert.True(CBool(GetField(form, "animatingDisc")))
         Assert.All(columnButtons, Sub(b) Assert.False(b.Enabled))
-        Drop()
-        Pump(1000)
+        PumpUntil(Function() Not CBool(GetField(form, "animatingDisc")))
         Assert.Equal(1, Board()(5, 3))
         Assert.Equal("Player 2's turn", LabelText("statusLabel"))
         Drop(3)
@@ -97,10 +96,8 @@ Public Class FourinaRowTests
         Dim player As New SoundPlayer(CType(GetField(form, "dropSound"), SoundPlayer).SoundLocation)
         SetField(form, "dropSound", player)
         Drop(0)
-        Dim until = DateTime.Now.AddSeconds(5)
-        While Not player.IsLoadCompleted AndAlso DateTime.Now < until
-            Pump(20)
-        End While
+        ' The play, and so the load, runs on a pool thread.
+        PumpUntil(Function() player.IsLoadCompleted)
         Assert.True(player.IsLoadCompleted)
     End Sub
 End Class

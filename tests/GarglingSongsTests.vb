@@ -14,6 +14,10 @@ Public Class GarglingSongsTests
         FindButton(form, "Submit Guess").PerformClick()
     End Sub
 
+    Private Function SongIndex() As Integer
+        Return CInt(GetField(form, "currentSongIndex"))
+    End Function
+
     Private Function GameOverTexts() As List(Of String)
         Return CType(GetField(form, "pnlGame"), Panel).Controls.Cast(Of Control)().Select(Function(c) c.Text).ToList()
     End Function
@@ -34,14 +38,16 @@ Public Class GarglingSongsTests
         Assert.Equal("CORRECT! +10 points", LabelText("lblResult"))
         Assert.Equal("Correct answer: Bohemian Rhapsody by Queen", LabelText("lblCorrectAnswer"))
         Assert.False(CType(GetField(form, "timer"), Timer).Enabled)
-        Pump(2300)
+        Pump(1500)
+        Assert.Equal(0, SongIndex())
+        PumpUntil(Function() SongIndex() = 1)
         Assert.StartsWith("GARGLED LYRICS: I", LabelText("lblGargledLyrics"))
         Assert.False(CType(GetField(form, "pnlResult"), Panel).Visible)
         Assert.True(CType(GetField(form, "timer"), Timer).Enabled)
         Guess("a john lennon song")
         Assert.Equal("CORRECT! +10 points", LabelText("lblResult"))
         Assert.Equal("Score: 20", LabelText("lblScore"))
-        Pump(2300)
+        PumpUntil(Function() SongIndex() = 2)
     End Sub
 
     <Fact>
@@ -50,8 +56,8 @@ Public Class GarglingSongsTests
         Assert.Equal("INCORRECT!", LabelText("lblResult"))
         Assert.Equal("Correct answer: Bohemian Rhapsody by Queen", LabelText("lblCorrectAnswer"))
         Assert.Equal("Score: 0", LabelText("lblScore"))
-        Pump(2300)
-        Assert.Equal(1, GetField(form, "currentSongIndex"))
+        PumpUntil(Function() SongIndex() = 1)
+        Assert.False(CType(GetField(form, "pnlResult"), Panel).Visible)
     End Sub
 
     <Fact>
@@ -60,8 +66,8 @@ Public Class GarglingSongsTests
         Assert.Equal("SONG SKIPPED", LabelText("lblResult"))
         Assert.Equal("Correct answer: Bohemian Rhapsody by Queen", LabelText("lblCorrectAnswer"))
         Pump(1000)
-        Assert.Equal(0, GetField(form, "currentSongIndex"))
-        Pump(800)
+        Assert.Equal(0, SongIndex())
+        PumpUntil(Function() SongIndex() = 1)
         Assert.StartsWith("GARGLED LYRICS: I", LabelText("lblGargledLyrics"))
     End Sub
 
@@ -69,7 +75,7 @@ Public Class GarglingSongsTests
     Public Sub TheGameEndsWhenTheSongsRunOut()
         SetField(form, "currentSongIndex", 5)
         FindButton(form, "Skip Song").PerformClick()
-        Pump(1800)
+        PumpUntil(Function() SongIndex() = 6)
         Assert.Equal({"GAME OVER!", "Final Score: 0", "Songs Guessed: 6 of 6", "Play Again"}, GameOverTexts())
         Assert.False(CType(GetField(form, "timer"), Timer).Enabled)
     End Sub
@@ -94,6 +100,6 @@ Public Class GarglingSongsTests
         Assert.StartsWith("GARGLED LYRICS: Is t", LabelText("lblGargledLyrics"))
         Guess("Queen")
         Assert.Equal("CORRECT! +10 points", LabelText("lblResult"))
-        Pump(2300)
+        PumpUntil(Function() SongIndex() = 1)
     End Sub
 End Class

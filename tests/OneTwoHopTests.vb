@@ -34,8 +34,9 @@ Public Class OneTwoHopTests
         Assert.All(Tiles(), Sub(b) Assert.True(b.Text = "HOP" OrElse CInt(b.Text) = CInt(b.Tag)))
         Assert.False(FindButton(form, "Start Game").Enabled)
         Assert.True(FindButton(form, "Reset").Enabled)
-        Pump(1300)
-        Assert.Equal("Time: 00:01", CType(GetField(form, "lblTime"), Label).Text)
+        Dim time = CType(GetField(form, "lblTime"), Label)
+        PumpUntil(Function() time.Text <> "Time: 00:00")
+        Assert.Equal("Time: 00:01", time.Text)
     End Sub
 
     <Fact>

@@ -43,6 +43,14 @@ Public MustInherit Class FormTest
         Loop While DateTime.Now < until
     End Sub
 
+    ''' <summary>Runs the form's messages and timers until the condition holds, ten seconds at most.</summary>
+    Protected Shared Sub PumpUntil(condition As Func(Of Boolean))
+        Dim until = DateTime.Now.AddSeconds(10)
+        While Not condition() AndAlso DateTime.Now < until
+            Pump(10)
+        End While
+    End Sub
+
     Protected Shared Function GetField(target As Object, name As String) As Object
         Return FindField(target.GetType(), name).GetValue(target)
     End Function
