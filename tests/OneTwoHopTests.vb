@@ -13,25 +13,19 @@ Public Class OneTwoHopTests
         Return CType(GetField(form, "lblStatus"), Label).Text
     End Function
 
-    ''' <summary>Starts rounds from seeded shuffles until the board fits.</summary>
-    Private Sub StartWith(fits As Func(Of List(Of Button), Boolean), Optional firstSeed As Integer = 0)
-        For seed = firstSeed To firstSeed + 100
-            SetField(form, "randomGenerator", New Random(seed))
-            FindButton(form, "Start Game").PerformClick()
-            If fits(Tiles()) Then Return
-            FindButton(form, "Reset").PerformClick()
-        Next
-    End Sub
-
     Private Function Tile(text As String) As Button
         Return Tiles().First(Function(b) b.Text = text)
     End Function
 
     <Fact>
-    Public Sub StartDealsAShuffledBoardAndShowsTheTime()
+    Public Sub StartDealsAllTwentyTilesAndShowsTheTime()
         FindButton(form, "Start Game").PerformClick()
-        Assert.Equal(16, CType(GetField(form, "pnlGameArea"), Panel).Controls.Count)
-        Assert.All(Tiles(), Sub(b) Assert.True(b.Text = "HOP" OrElse CInt(b.Text) = CInt(b.Tag)))
+        Dim area = CType(GetField(form, "pnlGameArea"), Panel)
+        Assert.Equal(20, area.Controls.Count)
+        Assert.Equal(4, Tiles().Where(Function(b) b.Text = "HOP").Count())
+        Assert.Equal(Enumerable.Range(1, 16), Tiles().Where(Function(b) b.Text <> "HOP").Select(Function(b) CInt(b.Tag)).OrderBy(Function(n) n))
+        Assert.All(Tiles(), Sub(b) Assert.True(area.ClientRectangle.Contains(b.Bounds)))
+        Assert.All(Tiles(), Sub(b) Assert.False(Tiles().Any(Function(o) o IsNot b AndAlso o.Bounds.IntersectsWith(b.Bounds))))
         Assert.False(FindButton(form, "Start Game").Enabled)
         Assert.True(FindButton(form, "Reset").Enabled)
         Dim time = CType(GetField(form, "lblTime"), Label)
@@ -41,8 +35,7 @@ Public Class OneTwoHopTests
 
     <Fact>
     Public Sub ClickingOneToSixteenInOrderWins()
-        ' Seed 2153 shuffles the four HOP tiles into the places that are left off the board.
-        StartWith(Function(tiles) tiles.All(Function(b) b.Text <> "HOP"), 2153)
+        FindButton(form, "Start Game").PerformClick()
         Tile("1").PerformClick()
         Assert.Equal("Good! Next number is 2", Status())
         Assert.Equal("Score: 10", CType(GetField(form, "lblScore"), Label).Text)
@@ -53,17 +46,20 @@ Public Class OneTwoHopTests
         Next
         Assert.StartsWith("Congratulations! You completed the game in ", Status())
         Assert.EndsWith(" with score: 160", Status())
+
+        FindButton(form, "Start Game").PerformClick()
+        Assert.Equal("Score: 0", CType(GetField(form, "lblScore"), Label).Text)
     End Sub
 
     <Fact>
     Public Sub AWrongNumberOrAHopTileEndsTheRound()
-        StartWith(Function(tiles) tiles.Any(Function(b) b.Text = "HOP") AndAlso tiles.Any(Function(b) b.Text = "5"))
+        FindButton(form, "Start Game").PerformClick()
         Tile("5").PerformClick()
         Assert.Equal("Wrong button! Game Over.", Status())
         Assert.All(Tiles(), Sub(b) Assert.False(b.Enabled))
 
         FindButton(form, "Reset").PerformClick()
-        StartWith(Function(tiles) tiles.Any(Function(b) b.Text = "HOP"))
+        FindButton(form, "Start Game").PerformClick()
         Tile("HOP").PerformClick()
         Assert.Equal("You clicked HOP! Game Over.", Status())
         Assert.All(Tiles(), Sub(b) Assert.False(b.Enabled))

@@ -88,8 +88,8 @@ Public Class Form1
     Private Sub SetupLayout()
         ' Position controls
         pnlGameArea.Location = New Point(20, 80)
-        ' The grid needs 4 * 110 + 10 = 450 pixels, so 540 leaves spare room.
-        pnlGameArea.Size = New Size(540, 540) ' 4x4 grid with margins
+        ' The grid needs 5 * 100 + 10 = 510 pixels, so 540 leaves spare room.
+        pnlGameArea.Size = New Size(540, 540) ' 4x5 grid with margins
 
         btnStart.Location = New Point(20, 20)
         btnReset.Location = New Point(150, 20)
@@ -116,6 +116,7 @@ Public Class Form1
         ' Reset game state
         currentNumber = 1
         score = 0
+        lblScore.Text = "Score: 0"
         gameStarted = True
         startTime = DateTime.Now
 
@@ -165,20 +166,19 @@ Public Class Form1
         numbers = numbers.OrderBy(Function(x) randomGenerator.Next()).ToList()
 
         ' Calculate button size and position
-        Dim buttonSize As Integer = 100
+        Dim buttonSize As Integer = 90
         Dim buttonMargin As Integer = 10
 
         ' Create buttons
         Dim index As Integer = 0
-        For row As Integer = 0 To 3
+        For row As Integer = 0 To 4
             For col As Integer = 0 To 3
-                ' The list holds 20 entries and the grid has 16 slots, so this is always true.
-                ' Only the first 16 shuffled entries are placed and the last four are never shown.
+                ' The list holds 20 entries and the grid has 20 slots, so every entry is placed.
                 If index < numbers.Count Then
                     Dim btn As New Button()
                     btn.Size = New Size(buttonSize, buttonSize)
-                    ' Each step is 110 pixels. For example, col 3 gives x = 3 * 110 + 10 = 340, so
-                    ' the right edge is at 440.
+                    ' Each step is 100 pixels. For example, col 3 gives x = 3 * 100 + 10 = 310, so
+                    ' the right edge is at 400.
                     btn.Location = New Point(col * (buttonSize + buttonMargin) + buttonMargin, row * (buttonSize + buttonMargin) + buttonMargin)
                     btn.Font = New Font("Arial", 16, FontStyle.Bold)
                     ' The Tag holds the tile's number, or -1 for a HOP tile. NumberButton_Click
