@@ -94,5 +94,7 @@ Public Class CorrectNumberTests
         Assert.False(FindButton(form, "RESTART GAME").Enabled)
         Assert.False(TargetLabel().Parent.Visible)
         Assert.Equal("", ResultText())
+        Assert.All(Enumerable.Range(0, 4), Sub(i) Assert.Equal("", AllControls(form).OfType(Of Label)().Single(Function(l) l.Name = $"playerDiff{i}").Text))
+        Assert.All(CType(GetField(form, "playerPanels"), List(Of Panel)), Sub(p) Assert.Equal(Color.FromArgb(50, 50, 50), p.BackColor))
     End Sub
 End Class

@@ -243,6 +243,10 @@ Public Class Form1
             playerResultLabel.Text = "Not set"
             playerResultLabel.ForeColor = Color.LightGray
         Next
+        For i As Integer = 0 To playerPanels.Count - 1
+            playerPanels(i).Controls($"playerDiff{i}").Text = ""
+            playerPanels(i).BackColor = Color.FromArgb(50, 50, 50)
+        Next
         resultLabel.Text = ""
 
         startButton.Enabled = True
