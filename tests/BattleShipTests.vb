@@ -17,6 +17,19 @@ Public Class BattleShipTests
         Return CType(GetField(form, "_statusLabel"), Label).Text
     End Function
 
+    Private Function Counter(prefix As String) As String
+        Return form.Controls.OfType(Of Label)().Single(Function(l) l.Text.StartsWith(prefix)).Text
+    End Function
+
+    ''' <summary>Gives the enemy shots until the status starts with the given text, 500 at most.</summary>
+    Private Sub EnemyFiresUntil(status As String)
+        For i = 1 To 500
+            If Me.Status().StartsWith(status) Then Return
+            SetField(form, "playerTurn", False)
+            Invoke(form, "Timer1_Tick", Nothing, EventArgs.Empty)
+        Next
+    End Sub
+
     Private Function GridFlags(name As String, flag As String) As IEnumerable(Of Boolean)
         Return CType(GetField(form, name & "Grid"), Array).Cast(Of Object)().Select(Function(c) CBool(c.GetType().GetProperty(flag).GetValue(c)))
     End Function
@@ -76,6 +89,7 @@ Public Class BattleShipTests
             ship.PerformClick()
         Next
         Assert.Equal("VICTORY! You sunk all enemy ships!", Status())
+        Assert.Equal("Your Hits: 17", Counter("Your Hits:"))
         EnemyCells(False)(0).PerformClick()
         Assert.Equal("VICTORY! You sunk all enemy ships!", Status())
     End Sub
@@ -98,20 +112,21 @@ Public Class BattleShipTests
     <Fact>
     Public Sub SeventeenEnemyHitsIsDefeat()
         PlaceFleet()
-        For i = 1 To 500
-            If Status().StartsWith("DEFEAT") Then Exit For
-            SetField(form, "playerTurn", False)
-            Invoke(form, "Timer1_Tick", Nothing, EventArgs.Empty)
-        Next
+        EnemyFiresUntil("DEFEAT")
         Assert.Equal("DEFEAT! All your ships have been sunk!", Status())
         Assert.Equal(17, GetField(form, "enemyHits"))
+        Assert.Equal("Enemy Hits: 17", Counter("Enemy Hits:"))
     End Sub
 
     <Fact>
     Public Sub RestartMakesBothGridsNewAndPlacingStartsAgain()
         PlaceFleet()
+        EnemyCells(True)(0).PerformClick()
+        EnemyFiresUntil("Enemy hit your ship!")
+        Assert.Equal(("Your Hits: 1", "Enemy Hits: 1"), (Counter("Your Hits:"), Counter("Enemy Hits:")))
         Dim oldCell = Cell("enemy", 0, 0)
         FindButton(form, "Restart Game").PerformClick()
+        Assert.Equal(("Your Hits: 0", "Enemy Hits: 0"), (Counter("Your Hits:"), Counter("Enemy Hits:")))
         Assert.Equal(64, Grid("enemy").Controls.Count)
         Assert.NotSame(oldCell, Cell("enemy", 0, 0))
         Assert.Equal("Game restarted! Place your ships on your grid.", Status())

@@ -231,6 +231,7 @@ Public Class Form1
         playerTurn = True
         playerHits = 0
         enemyHits = 0
+        UpdateScore()
 
         UpdateShipStatus()
     End Sub
@@ -401,6 +402,7 @@ Public Class Form1
                 ' to the enemy: 5 + 4 + 3 + 3 + 2 = 17 hit cells.
                 statusLabel.Text = "VICTORY! You sunk all enemy ships!"
                 playerTurn = False
+                UpdateScore()
                 Return
             End If
         Else
@@ -416,7 +418,6 @@ Public Class Form1
             Timer1.Start()
         End If
 
-        ' This is skipped after a victory because of the Return above.
         UpdateScore()
     End Sub
 
@@ -468,6 +469,7 @@ Public Class Form1
                 ' grids ignore clicks until restart.
                 statusLabel.Text = "DEFEAT! All your ships have been sunk!"
                 playerTurn = False
+                UpdateScore()
                 Return
             End If
         Else
