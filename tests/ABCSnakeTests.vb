@@ -116,6 +116,7 @@ Public Class ABCSnakeTests
         Invoke(form, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.R))
         Assert.Equal("Score: 0", Score())
         Assert.Equal(3, Snake().Count)
+        Assert.Equal(152, Timer.Interval)
         Assert.True(Timer.Enabled)
 
         Hold()

@@ -106,6 +106,7 @@ Public Class Form1
     End Sub
 
     Private Sub InitializeGame()
+        snakeLength = 1
         snakePositions.Clear()
         Dim startX As Integer = 400
         Dim startY As Integer = 250
@@ -118,6 +119,8 @@ Public Class Form1
         currentWord = ""
         targetLetter = "A"c
         score = 0
+        snakeSpeed = 200
+        gameTimer.Interval = snakeSpeed
         UpdateScoreDisplay()
         UpdateWordDisplay()
         UpdateTargetDisplay()

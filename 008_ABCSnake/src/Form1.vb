@@ -141,6 +141,7 @@ Public Class Form1
         Me.Text = "ABC Snake Game"
 
         ' Start the game
+        gameTimer.Interval = gameSpeed
         gameTimer.Start()
 
         ' Generate initial target letter
