@@ -51,6 +51,25 @@ Public Class NoneWithoutTests
     End Sub
 
     <Fact>
+    Public Sub HoveringPickingAndDeselectingBringATileBackToItsOwnColour()
+        ' The tints are added and taken off again, so a tile whose channels stay below the 255 cap is used.
+        Dim t = CType(GetField(form, "tiles"), Button(,)).Cast(Of Button)().First(Function(b) b.BackColor.R < 175)
+        Dim plain = t.BackColor.ToArgb()
+        Invoke(t, "OnMouseEnter", EventArgs.Empty)
+        t.PerformClick()
+        Invoke(t, "OnMouseLeave", EventArgs.Empty)
+        Dim picked = t.BackColor.ToArgb()
+        Assert.NotEqual(plain, picked)
+        Invoke(t, "OnMouseEnter", EventArgs.Empty)
+        Invoke(t, "OnMouseLeave", EventArgs.Empty)
+        Assert.Equal(picked, t.BackColor.ToArgb())
+        Invoke(t, "OnMouseEnter", EventArgs.Empty)
+        t.PerformClick()
+        Invoke(t, "OnMouseLeave", EventArgs.Empty)
+        Assert.Equal(plain, t.BackColor.ToArgb())
+    End Sub
+
+    <Fact>
     Public Sub ResetSelectionClearsThePicks()
         Tile(0, 0).PerformClick()
         Tile(2, 2).PerformClick()

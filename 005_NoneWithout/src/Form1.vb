@@ -13,6 +13,8 @@ Public Class Form1
     Private selectedTiles As New List(Of Point)
     Private random As New Random
     Private score As Integer = 0
+    ' The tile that MouseEnter last gave the hover tint, which MouseLeave takes off again.
+    Private hoveredTile As Button
 
     ' UI elements
     Private lblScore As Label
@@ -146,11 +148,13 @@ Public Class Form1
         ' Toggle selection
         If selectedTiles.Contains(point) Then
             selectedTiles.Remove(point)
-            clickedTile.BackColor = Color.FromArgb(clickedTile.BackColor.R, clickedTile.BackColor.G, clickedTile.BackColor.B)
+            clickedTile.BackColor = Color.FromArgb(Math.Max(clickedTile.BackColor.R - 50, 0),
+                                                 Math.Max(clickedTile.BackColor.G - 50, 0),
+                                                 Math.Max(clickedTile.BackColor.B - 50, 0))
             clickedTile.FlatStyle = FlatStyle.Standard
         Else
             selectedTiles.Add(point)
-            ' Brightening by 50 marks a pick. ResetSelection and MouseLeave take 50 off again.
+            ' Brightening by 50 marks a pick. ResetSelection and a second click take 50 off again.
             ' Channels are capped at 255.
             clickedTile.BackColor = Color.FromArgb(Math.Min(clickedTile.BackColor.R + 50, 255),
                                                  Math.Min(clickedTile.BackColor.G + 50, 255),
@@ -171,18 +175,17 @@ Public Class Form1
             tile.BackColor = Color.FromArgb(Math.Min(tile.BackColor.R + 30, 255),
                                           Math.Min(tile.BackColor.G + 30, 255),
                                           Math.Min(tile.BackColor.B + 30, 255))
+            hoveredTile = tile
         End If
     End Sub
 
     Private Sub Tile_MouseLeave(sender As Object, e As EventArgs)
         Dim tile As Button = DirectCast(sender, Button)
-        Dim point As Point = DirectCast(tile.Tag, Point)
 
-        If selectedTiles.Contains(point) Then
-            tile.BackColor = Color.FromArgb(Math.Max(tile.BackColor.R - 50, 0),
-                                          Math.Max(tile.BackColor.G - 50, 0),
-                                          Math.Max(tile.BackColor.B - 50, 0))
-        Else
+        ' Only the hover tint that MouseEnter gave this tile comes off. A tile already picked on
+        ' entering got none, and a pick or unpick meanwhile keeps to its own 50.
+        If tile Is hoveredTile Then
+            hoveredTile = Nothing
             tile.BackColor = Color.FromArgb(Math.Max(tile.BackColor.R - 30, 0),
                                           Math.Max(tile.BackColor.G - 30, 0),
                                           Math.Max(tile.BackColor.B - 30, 0))
