@@ -110,6 +110,23 @@ Public Class BattleShipTests
     End Sub
 
     <Fact>
+    Public Sub LateInTheGameTheEnemyStillFindsTheOneCellNotFiredAt()
+        PlaceFleet()
+        Dim cells = CType(GetField(form, "playerGrid"), Array).Cast(Of Object)().ToList()
+        Dim prop = Function(c As Object, name As String) c.GetType().GetProperty(name)
+        ' Each water cell in turn is the only one not yet fired at; 100 random draws miss it about one time in five.
+        For Each free In cells.Where(Function(c) Not CBool(prop(c, "HasShip").GetValue(c)))
+            For Each c In cells
+                prop(c, "IsHit").SetValue(c, c IsNot free)
+            Next
+            SetField(form, "playerTurn", False)
+            Invoke(form, "Timer1_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal("•", CType(prop(free, "Button").GetValue(free), Button).Text)
+        Next
+        Assert.Equal(0, GetField(form, "enemyHits"))
+    End Sub
+
+    <Fact>
     Public Sub SeventeenEnemyHitsIsDefeat()
         PlaceFleet()
         EnemyFiresUntil("DEFEAT")

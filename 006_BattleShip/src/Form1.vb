@@ -452,6 +452,15 @@ Public Class Form1
             attempts += 1
         Loop While playerGrid(row, col).IsHit And attempts < 100
 
+        ' When all 100 draws land on cells already fired at, the first cell not yet fired at is
+        ' taken, so no cell is fired at twice. One is always left, because the enemy fires once for
+        ' each of the player's misses, and there are at most 47 of those.
+        If playerGrid(row, col).IsHit Then
+            Dim free As Integer = Enumerable.Range(0, GRID_SIZE * GRID_SIZE).First(Function(i) Not playerGrid(i \ GRID_SIZE, i Mod GRID_SIZE).IsHit)
+            row = free \ GRID_SIZE
+            col = free Mod GRID_SIZE
+        End If
+
         ' Mark as hit
         playerGrid(row, col).IsHit = True
 
@@ -513,7 +522,10 @@ Public Class Form1
     End Sub
 
     Private Sub RestartGame(sender As Object, e As EventArgs)
-        ' Clear both grids
+        ' Clear both grids. The old buttons are disposed, so their handles are released.
+        For Each btn As Control In playerGridPanel.Controls.Cast(Of Control)().Concat(enemyGridPanel.Controls.Cast(Of Control)()).ToList()
+            btn.Dispose()
+        Next
         playerGridPanel.Controls.Clear()
         ' Old buttons are removed before InitializeGame builds 64 new ones on each panel.
         enemyGridPanel.Controls.Clear()
