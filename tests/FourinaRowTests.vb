@@ -85,6 +85,14 @@ Public Class FourinaRowTests
         Assert.Equal("Score: Player 1 - 1 | Player 2 - 0", LabelText("scoreLabel"))
         FindButton(form, "New Game").PerformClick()
         Assert.Equal("Score: Player 1 - 0 | Player 2 - 0", LabelText("scoreLabel"))
+        ' A disc still falling when Restart is clicked never lands on the new board.
+        Dim columnButtons = CType(GetField(form, "columnButtons"), Button())
+        columnButtons(2).PerformClick()
+        FindButton(form, "Restart Game").PerformClick()
+        Assert.All(columnButtons, Sub(b) Assert.True(b.Enabled))
+        Pump(1000)
+        Assert.Equal(0, Board()(5, 2))
+        Assert.Equal("Moves: 0", LabelText("movesLabel"))
     End Sub
 
     <Fact>

@@ -541,6 +541,12 @@ Public Class Form1
     End Sub
 
     Private Sub ResetGame()
+        ' A disc still falling is dropped with the old board, and the columns open again.
+        animationTimer.Stop()
+        animatingDisc = False
+        For Each btn As Button In columnButtons
+            btn.Enabled = True
+        Next
         InitializeGame()
         ' Player 1 always starts a new round. The scores are kept here; only New Game clears them.
         currentPlayer = 1
