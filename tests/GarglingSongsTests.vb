@@ -38,6 +38,11 @@ Public Class GarglingSongsTests
         Assert.Equal("CORRECT! +10 points", LabelText("lblResult"))
         Assert.Equal("Correct answer: Bohemian Rhapsody by Queen", LabelText("lblCorrectAnswer"))
         Assert.False(CType(GetField(form, "timer"), Timer).Enabled)
+        ' Clicks during the review pause change nothing.
+        FindButton(form, "Submit Guess").PerformClick()
+        FindButton(form, "Skip Song").PerformClick()
+        Assert.Equal("CORRECT! +10 points", LabelText("lblResult"))
+        Assert.Equal("Score: 10", LabelText("lblScore"))
         Pump(1500)
         Assert.Equal(0, SongIndex())
         PumpUntil(Function() SongIndex() = 1)

@@ -160,6 +160,8 @@ Public Class Form1
 
     Private Sub SubmitGuess(sender As Object, e As EventArgs)
         If currentSongIndex >= songs.Count Then Exit Sub
+        ' The result panel shows during the review pause, and its song has been judged already.
+        If pnlResult.Visible Then Exit Sub
 
         Dim userGuess = txtGuess.Text.Trim().ToLower()
         Dim currentSong = songs(currentSongIndex)
@@ -204,6 +206,7 @@ Public Class Form1
     End Sub
 
     Private Sub SkipSong(sender As Object, e As EventArgs)
+        If pnlResult.Visible Then Exit Sub
         Dim currentSong = songs(currentSongIndex)
 
         pnlResult.Visible = True
