@@ -2,6 +2,8 @@ Public Class Form1
     Dim snakeLength As Integer = 1
     Dim snakePositions As New List(Of Point)
     Dim snakeDirection As Direction = Direction.Right
+    ' The direction of the last step taken, which a turn may not reverse.
+    Dim lastMoveDirection As Direction = Direction.Right
     Dim snakeSpeed As Integer = 200
     Dim gameTimer As New Windows.Forms.Timer()
     Dim currentWord As String = ""
@@ -116,6 +118,7 @@ Public Class Form1
 
         ' A new snake heads right, away from its body, whatever way the last one went.
         snakeDirection = Direction.Right
+        lastMoveDirection = Direction.Right
         currentWord = ""
         targetLetter = "A"c
         score = 0
@@ -175,6 +178,8 @@ Public Class Form1
         ' Remove existing letter buttons
         For Each btn In letterButtons
             Me.Controls.Remove(btn)
+            btn.Font.Dispose()
+            btn.Dispose()
         Next
         letterButtons.Clear()
 
@@ -221,6 +226,7 @@ Public Class Form1
 
         ' Add new head and remove tail
         snakePositions.Insert(0, newHead)
+        lastMoveDirection = snakeDirection
 
         ' Only one tail segment is dropped per tick. Raising snakeLength on a pickup keeps one
         ' extra tail segment on the next tick, which grows the snake by one.
@@ -399,18 +405,18 @@ Public Class Form1
         If gameActive Then
             Select Case keyData
                 Case Keys.Up
-                    ' Reversing straight into the body is refused, and the same applies to each
-                    ' direction.
-                    If snakeDirection <> Direction.Down Then snakeDirection = Direction.Up
+                    ' Reversing the last step straight into the body is refused, and the same
+                    ' applies to each direction, however many keys come within one tick.
+                    If lastMoveDirection <> Direction.Down Then snakeDirection = Direction.Up
                     Return True
                 Case Keys.Down
-                    If snakeDirection <> Direction.Up Then snakeDirection = Direction.Down
+                    If lastMoveDirection <> Direction.Up Then snakeDirection = Direction.Down
                     Return True
                 Case Keys.Left
-                    If snakeDirection <> Direction.Right Then snakeDirection = Direction.Left
+                    If lastMoveDirection <> Direction.Right Then snakeDirection = Direction.Left
                     Return True
                 Case Keys.Right
-                    If snakeDirection <> Direction.Left Then snakeDirection = Direction.Right
+                    If lastMoveDirection <> Direction.Left Then snakeDirection = Direction.Right
                     Return True
                 Case Keys.Space
                     ' Toggle pause: only the timer stops, so the game stays active and the next
