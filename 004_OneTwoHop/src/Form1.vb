@@ -297,7 +297,7 @@ Public Class Form1
 
         ' Reset game state
         currentNumber = 1
-        score = 174
+        score = 0
         gameStarted = False
         gameTime = TimeSpan.Zero
 
