@@ -183,7 +183,11 @@ Partial Public Class Form1
         lblScrambled.Text = $"Scrambled Word: {scrambledWord}"
         lblWordHint.Text = $"Word Hint: {GetWordHint(currentWord)}"
 
-        ' Clear previous buttons
+        ' Clear previous buttons, disposing them and their fonts so their handles are released
+        For Each btn In letterButtons.Concat(answerButtons).ToList()
+            btn.Font.Dispose()
+            btn.Dispose()
+        Next
         pnlLetters.Controls.Clear()
         pnlAnswer.Controls.Clear()
         letterButtons.Clear()
