@@ -177,7 +177,10 @@ Public Class Form1
 
     Private Sub CreateLetterButtons()
         ' New Game calls this again, so the old buttons are removed first to avoid stacking a
-        ' second set.
+        ' second set. They are disposed, so their handles are released.
+        For Each btn As Control In lettersPanel.Controls.Cast(Of Control)().ToList()
+            btn.Dispose()
+        Next
         lettersPanel.Controls.Clear()
 
         Dim letters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
@@ -413,7 +416,8 @@ Public Class Form1
         ' them.
         CreateLetterButtons()
 
-        ' Reset UI
+        ' Reset UI, including the win or loss colour of the status
+        statusLabel.ResetForeColor()
         guessButton.Enabled = True
         guessTextBox.Enabled = True
         guessTextBox.Clear()
