@@ -254,6 +254,7 @@ Public Class Form1
         ' Remove all eggs
         For Each egg As PictureBox In eggs
             gamePanel.Controls.Remove(egg)
+            egg.Dispose()
         Next
         ' Clear after the loop, because changing a list inside For Each over it throws.
         eggs.Clear()
@@ -261,6 +262,7 @@ Public Class Form1
         ' Remove all chickens
         For Each chicken As PictureBox In chickens
             gamePanel.Controls.Remove(chicken)
+            chicken.Dispose()
         Next
 
         StartGame()
