@@ -21,12 +21,12 @@ Public Class Form1
     End Enum
 
     Public Sub New()
-        InitializeComponent2()
+        CreateControls()
         InitializeGame()
         SetupLetters()
     End Sub
 
-    Private Sub InitializeComponent2()
+    Private Sub CreateControls()
         ' Initialize form and controls not in the Designer
 
         ' Form settings
@@ -345,7 +345,7 @@ Public Class Form1
 
     Private Sub UpdateScoreDisplay()
         For Each ctrl As Control In Me.Controls
-            ' Labels are found by the Name set in InitializeComponent2, so the two must match.
+            ' Labels are found by the Name set in CreateControls, so the two must match.
             If ctrl.Name = "lblScore" Then
                 ctrl.Text = $"Score: {score}"
                 Exit For

@@ -64,13 +64,13 @@ Public Class Form1
     End Class
 
     Public Sub New()
-        InitializeComponent2()
-        ' InitializeComponent2 must run first, because InitializeGame adds buttons to panels it
+        CreateControls()
+        ' CreateControls must run first, because InitializeGame adds buttons to panels it
         ' creates.
         InitializeGame()
     End Sub
 
-    Private Sub InitializeComponent2()
+    Private Sub CreateControls()
         ' Set form properties
         Me.Text = "Naval Battle Game"
         Me.Size = New Size(900, 700)
