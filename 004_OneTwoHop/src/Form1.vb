@@ -4,8 +4,8 @@
 ''' </summary>
 Public Class Form1
     ' Game constants
-    Private Const GRID_SIZE As Integer = 40
-    Private Const TOTAL_BUTTONS As Integer = 16
+    Private Const BUTTON_HEIGHT As Integer = 40
+    Private Const NUMBER_BUTTONS As Integer = 16
     Private buttons As New List(Of Button)
     Private currentNumber As Integer = 1
     Private score As Integer = 0
@@ -47,7 +47,7 @@ Public Class Form1
         btnStart.Text = "Start Game"
         btnStart.BackColor = Color.LightGreen
         btnStart.Font = New Font("Arial", 12, FontStyle.Bold)
-        btnStart.Size = New Size(120, GRID_SIZE)
+        btnStart.Size = New Size(120, BUTTON_HEIGHT)
         Me.Controls.Add(btnStart)
 
         ' Create reset button
@@ -55,7 +55,7 @@ Public Class Form1
         btnReset.Text = "Reset"
         btnReset.BackColor = Color.LightCoral
         btnReset.Font = New Font("Arial", 12, FontStyle.Bold)
-        btnReset.Size = New Size(120, GRID_SIZE)
+        btnReset.Size = New Size(120, BUTTON_HEIGHT)
         ' Stays off until a round exists to reset.
         btnReset.Enabled = False
         Me.Controls.Add(btnReset)
@@ -152,7 +152,7 @@ Public Class Form1
         Dim numbers As New List(Of Integer)
 
         ' Add numbers 1-16
-        For i As Integer = 1 To TOTAL_BUTTONS
+        For i As Integer = 1 To NUMBER_BUTTONS
             numbers.Add(i)
         Next
 
@@ -234,7 +234,7 @@ Public Class Form1
             lblStatus.ForeColor = Color.DarkGreen
 
             ' Check if game is over
-            If currentNumber > TOTAL_BUTTONS Then
+            If currentNumber > NUMBER_BUTTONS Then
                 EndGame(True)
             End If
         Else
