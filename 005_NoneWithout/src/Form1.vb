@@ -206,7 +206,7 @@ Public Class Form1
             lblScore.Text = $"Score: {score}"
 
             ' Remember the group size for the message
-            Dim pointsForDisplay As Integer = selectedTiles.Count
+            Dim groupSize As Integer = selectedTiles.Count
 
             ' Cleared tiles are hidden and disabled rather than removed. They stay in the
             ' tiles array until InitializeGame disposes them, and they can no longer be
@@ -220,7 +220,7 @@ Public Class Form1
             selectedTiles.Clear()
 
             ' Show completion message
-            MessageBox.Show($"Good job! +{pointsForDisplay * 10} points", "Group Completed",
+            MessageBox.Show($"Good job! +{groupSize * 10} points", "Group Completed",
                           MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
     End Sub
