@@ -182,7 +182,7 @@ Public Class Form1
         ' Create status label
         statusLabel = New Label()
         statusLabel.Size = New Size(600, 40)
-        statusLabel.Location = New Point(Me.Width \ 2 - 300, boardPanel.Bottom + 0)
+        statusLabel.Location = New Point(Me.Width \ 2 - 300, boardPanel.Bottom)
         statusLabel.Font = New Font("Arial", 14, FontStyle.Bold)
         statusLabel.TextAlign = ContentAlignment.MiddleCenter
         Me.Controls.Add(statusLabel)
@@ -190,7 +190,7 @@ Public Class Form1
         ' Create score label
         scoreLabel = New Label()
         scoreLabel.Size = New Size(300, 30)
-        scoreLabel.Location = New Point(Me.Width \ 2 - 150, statusLabel.Bottom + 0)
+        scoreLabel.Location = New Point(Me.Width \ 2 - 150, statusLabel.Bottom)
         scoreLabel.Font = New Font("Arial", 11)
         scoreLabel.TextAlign = ContentAlignment.MiddleCenter
         Me.Controls.Add(scoreLabel)
@@ -206,7 +206,7 @@ Public Class Form1
         restartButton = New Button()
         restartButton.Text = "Restart Game"
         restartButton.Size = New Size(140, 40)
-        restartButton.Location = New Point(Me.Width \ 2 - 150, movesLabel.Bottom + 0)
+        restartButton.Location = New Point(Me.Width \ 2 - 150, movesLabel.Bottom)
         restartButton.Font = New Font("Arial", 10, FontStyle.Bold)
         restartButton.BackColor = Color.LightGray
         restartButton.FlatStyle = FlatStyle.Flat
@@ -216,7 +216,7 @@ Public Class Form1
         newGameButton = New Button()
         newGameButton.Text = "New Game"
         newGameButton.Size = New Size(140, 40)
-        newGameButton.Location = New Point(Me.Width \ 2 + 10, movesLabel.Bottom + 0)
+        newGameButton.Location = New Point(Me.Width \ 2 + 10, movesLabel.Bottom)
         newGameButton.Font = New Font("Arial", 10, FontStyle.Bold)
         newGameButton.BackColor = Color.LightGreen
         newGameButton.FlatStyle = FlatStyle.Flat
@@ -320,7 +320,6 @@ Public Class Form1
     Private Sub ColumnButton_MouseEnter(sender As Object, e As EventArgs)
         If gameOver OrElse animatingDisc Then Return
 
-        Dim col As Integer = CInt(CType(sender, Button).Tag)
         Dim btn As Button = CType(sender, Button)
 
         ' Change color based on current player
