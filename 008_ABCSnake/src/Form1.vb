@@ -181,14 +181,14 @@ Public Class Form1
         ' Cells are square, sized by the tighter axis after a 20 px side margin and 80 px for the
         ' header. For example, a 784x561 client area gives Min(764\20, 481\20) = 24 px cells and
         ' startX = (784 - 480)\2 = 152.
-        Dim gridSize As Integer = Math.Min(availableWidth \ GRID_SIZE, availableHeight \ GRID_SIZE)
-        Dim startX As Integer = (Me.ClientSize.Width - (GRID_SIZE * gridSize)) \ 2
+        Dim cellSize As Integer = Math.Min(availableWidth \ GRID_SIZE, availableHeight \ GRID_SIZE)
+        Dim startX As Integer = (Me.ClientSize.Width - (GRID_SIZE * cellSize)) \ 2
         Dim startY As Integer = 70 ' Below score and target labels
 
         ' Draw grid
         For i As Integer = 0 To GRID_SIZE
-            g.DrawLine(Pens.DarkGray, startX + i * gridSize, startY, startX + i * gridSize, startY + GRID_SIZE * gridSize)
-            g.DrawLine(Pens.DarkGray, startX, startY + i * gridSize, startX + GRID_SIZE * gridSize, startY + i * gridSize)
+            g.DrawLine(Pens.DarkGray, startX + i * cellSize, startY, startX + i * cellSize, startY + GRID_SIZE * cellSize)
+            g.DrawLine(Pens.DarkGray, startX, startY + i * cellSize, startX + GRID_SIZE * cellSize, startY + i * cellSize)
         Next
 
         ' Draw snake
@@ -199,14 +199,14 @@ Public Class Form1
 
             ' Fill segment
             Using brush As New SolidBrush(segmentColor)
-                g.FillRectangle(brush, startX + segment.X * gridSize + 1, startY + segment.Y * gridSize + 1, gridSize - 2, gridSize - 2)
+                g.FillRectangle(brush, startX + segment.X * cellSize + 1, startY + segment.Y * cellSize + 1, cellSize - 2, cellSize - 2)
             End Using
 
             ' Draw eyes on head
             If i = 0 Then
                 Using eyeBrush As New SolidBrush(Color.Black)
-                    g.FillEllipse(eyeBrush, startX + segment.X * gridSize + gridSize \ 3, startY + segment.Y * gridSize + gridSize \ 4, gridSize \ 6, gridSize \ 6)
-                    g.FillEllipse(eyeBrush, startX + segment.X * gridSize + gridSize \ 2, startY + segment.Y * gridSize + gridSize \ 4, gridSize \ 6, gridSize \ 6)
+                    g.FillEllipse(eyeBrush, startX + segment.X * cellSize + cellSize \ 3, startY + segment.Y * cellSize + cellSize \ 4, cellSize \ 6, cellSize \ 6)
+                    g.FillEllipse(eyeBrush, startX + segment.X * cellSize + cellSize \ 2, startY + segment.Y * cellSize + cellSize \ 4, cellSize \ 6, cellSize \ 6)
                 End Using
             End If
         Next
@@ -217,26 +217,26 @@ Public Class Form1
 
             ' Draw letter background
             Using bgBrush As New SolidBrush(Color.Red)
-                g.FillRectangle(bgBrush, startX + targetPos.X * gridSize + 1, startY + targetPos.Y * gridSize + 1, gridSize - 2, gridSize - 2)
+                g.FillRectangle(bgBrush, startX + targetPos.X * cellSize + 1, startY + targetPos.Y * cellSize + 1, cellSize - 2, cellSize - 2)
             End Using
 
             ' Draw letter
-            Using font As New Font("Arial", gridSize \ 2, FontStyle.Bold)
+            Using font As New Font("Arial", cellSize \ 2, FontStyle.Bold)
                 Using brush As New SolidBrush(Color.White)
                     Dim sf As New StringFormat With {
                         .Alignment = StringAlignment.Center,
                         .LineAlignment = StringAlignment.Center
                     }
                     g.DrawString(targetLetter.ToString(), font, brush,
-                               New RectangleF(startX + targetPos.X * gridSize, startY + targetPos.Y * gridSize,
-                                              gridSize, gridSize), sf)
+                               New RectangleF(startX + targetPos.X * cellSize, startY + targetPos.Y * cellSize,
+                                              cellSize, cellSize), sf)
                 End Using
             End Using
         End If
 
         ' Draw grid border
         Using pen As New Pen(Color.White, 2)
-            g.DrawRectangle(pen, startX, startY, GRID_SIZE * gridSize, GRID_SIZE * gridSize)
+            g.DrawRectangle(pen, startX, startY, GRID_SIZE * cellSize, GRID_SIZE * cellSize)
         End Using
     End Sub
 
