@@ -193,9 +193,8 @@ Public Class Form1
         ' This is a one-shot timer. It stops and disposes itself on its first tick, then moves on
         ' and resumes the countdown, unless the last song has passed and the game is over.
         AddHandler delayTimer.Tick, Sub()
-                                        Dim delayTimerLocal As Timer = CType(delayTimer, Timer)
-                                        delayTimerLocal.Stop()
-                                        delayTimerLocal.Dispose()
+                                        delayTimer.Stop()
+                                        delayTimer.Dispose()
                                         ' The index only advances after the delay, so the answer
                                         ' shown belongs to the song that was just judged.
                                         currentSongIndex += 1
@@ -219,9 +218,8 @@ Public Class Form1
         Dim skipTimer = New Timer()
         skipTimer.Interval = 1500
         AddHandler skipTimer.Tick, Sub()
-                                       Dim skipTimerLocal As Timer = CType(skipTimer, Timer)
-                                       skipTimerLocal.Stop()
-                                       skipTimerLocal.Dispose()
+                                       skipTimer.Stop()
+                                       skipTimer.Dispose()
                                        ' A skipped song also advances the index, so
                                        ' currentSongIndex counts every song passed: right, wrong
                                        ' or skipped.
