@@ -5,7 +5,7 @@ Public Class Form1
     ''' <summary>
     ''' StartGame sets this to 60 before the first display or tick.
     ''' </summary>
-    Private timeLeft As Integer = 533
+    Private timeLeft As Integer = 60
     Private chickenCount As Integer = 5
     Private mrsJansenX As Integer = 0
     Private mrsJansenY As Integer = 0
