@@ -184,7 +184,7 @@ Partial Public Class Form1
         lblWordHint.Text = $"Word Hint: {GetWordHint(currentWord)}"
 
         ' Clear previous buttons, disposing them and their fonts so their handles are released
-        For Each btn In letterButtons.Concat(answerButtons).ToList()
+        For Each btn In letterButtons.Concat(answerButtons)
             btn.Font.Dispose()
             btn.Dispose()
         Next
